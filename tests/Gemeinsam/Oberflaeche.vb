@@ -57,6 +57,7 @@ Public Module Oberflaeche
                 Dim antwort As DialogResult = DialogResult.OK
                 Antworten.TryDequeue(antwort)
                 f.DialogResult = antwort
+                f.Close()
             End If
         Next
     End Sub

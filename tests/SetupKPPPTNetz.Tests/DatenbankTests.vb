@@ -1,0 +1,192 @@
+Imports System.IO
+
+''' <summary> Jobs A1 to A5: the database setup through its own forms and module. </summary>
+Public Class DatenbankTests
+    Implements IDisposable, IClassFixture(Of SqlStandInFixture)
+
+    Private Const Passwort As String = "Geheim1"
+
+    Public Sub New()
+        Environment.SetEnvironmentVariable("Tmp", NeuerOrdner())
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        AllesSchliessen()
+        If gLogW IsNot Nothing Then gLogW.Dispose()
+    End Sub
+
+    ''' <summary> Starts Setup, opens SQLAnbindung (KPPPT-Datenbank erstellen) and fills it in. </summary>
+    Private Function Anbindung(pDatenbank As String, pBenutzer As String) As SQLAnbindung
+        Dim formulare = SetupKPPPT_Netz.My.MyProject.Forms
+        formulare.Setup.Show()
+        formulare.Setup.KPPDB.PerformClick()
+        With formulare.SQLAnbindung
+            .txtUserID.Text = AdminLogin
+            .txtPwd.Text = AdminPasswort
+            .DBName.Text = pDatenbank
+            .DBBenutzer.Text = pBenutzer
+            .DBPasswort.Text = Passwort
+            .DBPasswortWiederholung.Text = Passwort
+        End With
+        Return formulare.SQLAnbindung
+    End Function
+
+    Private Sub Installieren(pDatenbank As String, pBenutzer As String, Optional pSicherung As String = "")
+        Ausfuehren(Sub()
+                       Dim f As SQLAnbindung = Anbindung(pDatenbank, pBenutzer)
+                       If pSicherung <> "" Then
+                           f.MusterDB.Checked = False
+                           f.Sicherungpfad.Text = pSicherung
+                       End If
+                       f.InstallDB.PerformClick()
+                   End Sub)
+    End Sub
+
+    Private Function Datei(pDatenbank As String) As String
+        Return Path.Combine(Datenordner(), "DATA", pDatenbank & ".mdf")
+    End Function
+
+    ''' <summary> A backup of another database, with a licence row and a second table. </summary>
+    Private Function FremdeSicherung() As String
+        Dim pfad As String = Path.Combine(NeuerOrdner(), "Kunde.bak")
+        File.WriteAllLines(pfad, {"SQL Server stand-in backup", "Database" & vbTab & "KPPPT", "BackupSetId" & vbTab & Guid.NewGuid().ToString(),
+            "File" & vbTab & "KPPPT" & vbTab & "D", "File" & vbTab & "KPPPT_log" & vbTab & "L",
+            "Table" & vbTab & "_tabVersion" & vbTab & "DBK" & vbTab & "DBD", "Row" & vbTab & "Lizenz" & vbTab & "Datum",
+            "Table" & vbTab & "Kunden" & vbTab & "Name", "Row" & vbTab & "Kunde 1"})
+        Return pfad
+    End Function
+
+    <Fact>
+    Public Sub A1_Start_listet_SQL_Server_dieses_Rechners()
+        Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SetupKPPPTNetz.exe")
+        Dim protokoll As String = StartenBisProtokoll(exe, NeuerOrdner(), "Systemprüfung abgeschlossen")
+
+        Assert.Contains("Server zu Auswahlliste hinzugefügt: " & Instanz, protokoll)
+    End Sub
+
+    <Fact>
+    Public Sub A2_legt_Datenbank_mit_Testzeitraum_an()
+        Ausfuehren(Sub()
+                       Dim f As SQLAnbindung = Anbindung("KPPA2", "kppa2")
+                       Assert.Contains(Instanz, SetupKPPPT_Netz.My.MyProject.Forms.Setup.OfficePfad.Text)
+                       Assert.Equal(Instanz, f.MeineServer.Text)
+                       Assert.Equal(Path.Combine(Datenordner(), "DATA"), f.Datenpfad.Text)
+                       f.InstallDB.PerformClick()
+                       Assert.Equal("Fertig!", f.Meldung.Text)
+                   End Sub)
+
+        Dim zeile As String() = Zeilen(Datei("KPPA2")).Single().Split(CChar(vbTab))
+        Assert.Equal("\N", zeile(1))
+        Assert.Equal(Date.Now.AddDays(60).Date, CDate(fES(zeile(2))).Date)
+        Assert.True(File.Exists(Path.Combine(Datenordner(), "Log", "KPPA2.ldf")))
+        Using verbindung = Verbinden("kppa2", Passwort)
+            Assert.Equal("KPPA2", verbindung.Database)
+        End Using
+        Assert.Empty(Meldungen)
+    End Sub
+
+    <Fact>
+    Public Sub A2_weist_falsche_Schluessel_ab()
+        For Each schluessel In {({"11111", "1111", "111111", "111"}), ({"123", "", "", ""})}
+            Ausfuehren(Sub()
+                           Dim f As SQLAnbindung = Anbindung("KPPKEY", "kppkey")
+                           f.T1.Text = schluessel(0)
+                           f.T2.Text = schluessel(1)
+                           f.T3.Text = schluessel(2)
+                           f.T4.Text = schluessel(3)
+                           f.InstallDB.PerformClick()
+                           f.Close()
+                       End Sub)
+        Next
+
+        Assert.Equal(2, Meldungen.Count)
+        Assert.All(Meldungen, Sub(m) Assert.StartsWith("Sie haben keinen gültigen Lizenzschlüssel eingegeben", m))
+        Assert.False(File.Exists(Datei("KPPKEY")))
+        Assert.Null(Verbinden("kppkey", Passwort))
+    End Sub
+
+    <Fact>
+    Public Sub A2_prueft_Eingaben_und_Anmeldung()
+        Ausfuehren(Sub()
+                       Dim f As SQLAnbindung = Anbindung("KPPIN", "kppin")
+                       f.DBPasswortWiederholung.Text = "anders"
+                       f.InstallDB.PerformClick()
+                       f.DBPasswortWiederholung.Text = Passwort
+                       f.DBName.Text = ""
+                       f.InstallDB.PerformClick()
+                       f.DBName.Text = "KPPIN"
+                       f.txtPwd.Text = "falsch"
+                       f.InstallDB.PerformClick()
+                       f.Close()
+                   End Sub)
+
+        Assert.StartsWith("Die eingegebenen Passwörter stimmen nicht überein", Meldungen(0))
+        Assert.Equal("Bitte geben Sie den gewünschten Namen für die Datenbank an.", Meldungen(1))
+        Assert.StartsWith("Der ausgewählte Server oder die Datenbank existiert nicht oder ist nicht erreichbar", Meldungen(2))
+        Assert.False(File.Exists(Datei("KPPIN")))
+        Assert.Null(Verbinden("kppin", Passwort))
+    End Sub
+
+    <Fact>
+    Public Sub A3_ersetzt_vorhandene_Datenbank_nach_Rueckfrage()
+        Installieren("KPPA3", "kppa3")
+        File.AppendAllText(Datei("KPPA3"), "Table" & vbTab & "Marker" & vbTab & "X" & vbLf)
+        Antworte(DialogResult.OK)
+        Installieren("KPPA3", "kppa3")
+
+        Assert.Contains("existiert bereits eine Datenbank mit dem Namen KPPA3", Meldungen.Single())
+        Assert.DoesNotContain("Marker", File.ReadAllText(Datei("KPPA3")))
+        Assert.Equal(Date.Now.AddDays(60).Date, CDate(fES(Zeilen(Datei("KPPA3")).Single().Split(CChar(vbTab))(2))).Date)
+    End Sub
+
+    <Fact>
+    Public Sub A3_Abbrechen_bei_fremder_Sicherung_behaelt_Datenbank()
+        Installieren("KPPA3B", "kppa3b", FremdeSicherung())
+        Antworte(DialogResult.Cancel)
+        Installieren("KPPA3B", "kppa3b")
+
+        Assert.Contains("stammt nicht von dieser Datenbank", Meldungen.Single())
+        Dim inhalt As String() = Zeilen(Datei("KPPA3B"))
+        Assert.Equal("Row" & vbTab & "Kunde 1", inhalt(1))
+        ' As coded, the later steps still run: the trial is written into the kept database.
+        Assert.StartsWith("Row" & vbTab & "\N" & vbTab, inhalt(0))
+    End Sub
+
+    <Fact>
+    Public Sub A4_stellt_gewaehlte_Sicherung_mit_ihrer_Lizenz_her()
+        Installieren("KPPA4", "kppa4", FremdeSicherung())
+
+        Assert.Equal({"Row" & vbTab & "Lizenz" & vbTab & "Datum", "Row" & vbTab & "Kunde 1"}, Zeilen(Datei("KPPA4")))
+        Assert.NotNull(Verbinden("kppa4", Passwort))
+        Assert.Empty(Meldungen)
+    End Sub
+
+    <Fact>
+    Public Sub A5_sucht_und_entfernt_Datenbank_und_Benutzer()
+        Installieren("KPPA5", "kppa5")
+        Ausfuehren(Sub()
+                       SetupKPPPT_Netz.My.MyProject.Forms.Setup.Deinstallieren.PerformClick()
+                       Dim u As UnInstall = SetupKPPPT_Netz.My.MyProject.Forms.UnInstall
+                       u.DBName.Text = "KPPA5"
+                       u.DBBenutzer.Text = "kppa5"
+                       u.DBPasswort.Text = "falsch"
+                       u.Suche.PerformClick()
+                       Assert.Equal(0, u.MeineServer.Items.Count)
+                       u.DBPasswort.Text = Passwort
+                       u.Suche.PerformClick()
+                       Assert.Equal(Instanz, u.MeineServer.Text)
+                       u.txtUserID.Text = AdminLogin
+                       u.txtPwd.Text = AdminPasswort
+                       u.UnInstallDB.PerformClick()
+                   End Sub)
+
+        Assert.Equal("Die Deinstallation der Anwendung KPPPT wurde vollständig durchfgeführt.", Meldungen.Single())
+        Assert.False(File.Exists(Datei("KPPA5")))
+        Assert.False(File.Exists(Path.Combine(Datenordner(), "Log", "KPPA5.ldf")))
+        Assert.Null(Verbinden("kppa5", Passwort))
+        Using admin = Verbinden(AdminLogin, AdminPasswort, "KPPA5")
+            Assert.Null(admin)
+        End Using
+    End Sub
+
+End Class
