@@ -1,6 +1,6 @@
 Public Class Setup
 
-    Dim strSetupPfad As String 'Ablageort des Setups
+    Dim strSetupPfad As String = New System.IO.FileInfo(Application.ExecutablePath).DirectoryName & "\" 'Ablageort des Setups
     Dim strSetup As String 'Bezeichnung des Hauptsetup-Programms
 
     Private Sub Frontend_Installation_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Frontend_Installation.Click
@@ -62,6 +62,24 @@ Public Class Setup
         End If
 
         ' The system is checked again only once both driver buttons are disabled.
+        If MSSQLOLEDB.Enabled = False And MSSQLODBC.Enabled = False Then
+            System_pruefen()
+        End If
+
+    End Sub
+
+    Private Sub MSSQLODBC_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MSSQLODBC.Click
+        gLogW.WriteLine("[" & Date.Now.ToString() & "] " & "Installation SQL Server ODBC Client...")
+        Shell("Msiexec.exe /i """ & strSetupPfad & "SQLCLient\msodbcsql.msi""", AppWinStyle.NormalFocus, True)
+
+        If MSODBCSQLNichtInstalliert() = True Then
+            MSSQLODBC.Enabled = True
+            gLogW.WriteLine("[" & Date.Now.ToString() & "] " & "Installation SQL Server ODBC fehlgeschlagen")
+        Else
+            MSSQLODBC.Enabled = False
+            gLogW.WriteLine("[" & Date.Now.ToString() & "] " & "Installation SQL Server ODBC abgeschlossen.")
+        End If
+
         If MSSQLOLEDB.Enabled = False And MSSQLODBC.Enabled = False Then
             System_pruefen()
         End If

@@ -109,6 +109,29 @@ Public Module Programmstart
         Return ""
     End Function
 
+    ''' <summary>
+    ''' True when a program was started with the argument within 10 seconds; the process is ended.
+    ''' </summary>
+    Public Function Gestartet(pProgramm As String, pArgument As String) As Boolean
+        Dim bis As Date = Date.Now.AddSeconds(10)
+        Do While Date.Now < bis
+            For Each ordner In Directory.GetDirectories("/proc")
+                Dim befehl As String = ""
+                Try
+                    befehl = File.ReadAllText(Path.Combine(ordner, "cmdline"))
+                Catch ex As IOException
+                Catch ex As UnauthorizedAccessException
+                End Try
+                If befehl.Contains(pProgramm) AndAlso befehl.Contains(pArgument) Then
+                    Process.GetProcessById(CInt(Path.GetFileName(ordner))).Kill()
+                    Return True
+                End If
+            Next
+            Threading.Thread.Sleep(200)
+        Loop
+        Return False
+    End Function
+
     ''' <summary> Reads a file that another writer may still hold open. </summary>
     Public Function LeseGeteilt(pDatei As String) As String
         Using s As New FileStream(pDatei, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)

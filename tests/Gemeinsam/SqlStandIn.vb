@@ -33,8 +33,11 @@ Public Module SqlStandIn
         mProzess = Process.Start(info)
         Dim zeile As String = mProzess.StandardOutput.ReadLine()
         If zeile Is Nothing OrElse Not zeile.Contains("listening") Then Throw New InvalidOperationException("SQL Server stand-in did not start: " & zeile)
+        MedienBereitstellen()
+    End Sub
 
-        ' The setup media beside the program, as the build leaves them.
+    ''' <summary> The setup media beside the running program, as the build leaves them. </summary>
+    Public Sub MedienBereitstellen()
         Dim programmOrdner As String = Path.GetDirectoryName(Application.ExecutablePath)
         For Each medium In {"KPPPT606", "SQLCLient"}
             Dim link As String = Path.Combine(programmOrdner, medium)

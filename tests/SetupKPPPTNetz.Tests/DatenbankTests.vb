@@ -190,3 +190,28 @@ Public Class DatenbankTests
     End Sub
 
 End Class
+
+''' <summary> Job A6: Abbrechen closes the log, offers to show it and closes the window. </summary>
+Public Class AbbrechenTests
+    Implements IDisposable
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        AllesSchliessen()
+    End Sub
+
+    <Fact>
+    Public Sub A6_Abbrechen_zeigt_Protokoll_und_schliesst()
+        Environment.SetEnvironmentVariable("Tmp", NeuerOrdner())
+        Ausfuehren(Sub()
+                       SetupKPPPT_Netz.My.MyProject.Forms.Setup.Show()
+                       Antworte(DialogResult.Yes)
+                       SetupKPPPT_Netz.My.MyProject.Forms.Setup.Abbrechen.PerformClick()
+                       Assert.Equal(0, Application.OpenForms.Count)
+                   End Sub)
+
+        Assert.Equal("Installationsprotokoll ansehen?", Meldungen.Single())
+        Assert.Throws(Of ObjectDisposedException)(Sub() gLogW.WriteLine())
+        Assert.True(Gestartet("notepad.exe", gLogdatei))
+    End Sub
+
+End Class
