@@ -14,7 +14,7 @@ Public Class INIDatei
 
     Public Sub WertSchreiben(ByVal pAbschnitt As String, ByVal pSchluessel As String, ByVal pWert As String)
         Dim zeilen As New List(Of String)
-        If File.Exists(mPfad) Then zeilen.AddRange(File.ReadAllLines(mPfad, System.Text.Encoding.Default))
+        If File.Exists(mPfad) Then zeilen.AddRange(File.ReadAllLines(mPfad, System.Text.Encoding.GetEncoding(1252)))
         Dim neueZeile As String = pSchluessel & "=" & pWert
         Dim abschnitt As Integer = zeilen.FindIndex(Function(z) String.Equals(z.Trim(), "[" & pAbschnitt & "]", StringComparison.OrdinalIgnoreCase))
 
@@ -37,7 +37,7 @@ Public Class INIDatei
             If einfuegen >= 0 Then zeilen.Insert(einfuegen, neueZeile)
         End If
 
-        File.WriteAllLines(mPfad, zeilen, System.Text.Encoding.Default)
+        File.WriteAllLines(mPfad, zeilen, System.Text.Encoding.GetEncoding(1252))
     End Sub
 
 End Class

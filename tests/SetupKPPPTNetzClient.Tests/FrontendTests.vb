@@ -81,7 +81,7 @@ Public Class FrontendTests
                      Directory.GetFiles(programm).Select(Function(d) Path.GetFileName(d)).OrderBy(Function(d) d, StringComparer.Ordinal))
         Assert.True(Directory.Exists(Path.Combine(programm, "Kundenvorlagen", "Prüfungsfallebene")))
         Assert.True(Directory.Exists(Path.Combine(mZiel, "Export")))
-        Dim ini As String() = File.ReadAllLines(Path.Combine(programm, "KPPPT.ini"), Text.Encoding.Default)
+        Dim ini As String() = File.ReadAllLines(Path.Combine(programm, "KPPPT.ini"), Text.Encoding.GetEncoding(1252))
         Assert.Equal("[KPPPT]", ini(0))
         Assert.Contains("ExportPfad=" & Path.Combine(mZiel, "Export") & "\", ini)
         Assert.Contains("[Verbindungen]", ini)
@@ -151,7 +151,7 @@ Public Class INIDateiTests
         ini.WertSchreiben("Verbindungen", "VerbindungOLEDB1", "Provider=X;User ID=u")
 
         Assert.Equal({"[KPPPT]", "resize=True", "Zoom=9", "[Verbindungen]", "DBName1=A", "VerbindungOLEDB1=Provider=X;User ID=u"},
-                     File.ReadAllLines(pfad, Text.Encoding.Default))
+                     File.ReadAllLines(pfad, Text.Encoding.GetEncoding(1252)))
     End Sub
 
 End Class
