@@ -156,9 +156,9 @@ Public Module Server
     ''' <summary> Carries out one statement of a batch. </summary>
     Public Function Execute(session As TdsSession, text As String) As Result
         Dim result As New Result()
-        Dim t As New Tokens(text)
         SyncLock Gate
             Try
+                Dim t As New Tokens(text)
                 If t.Accept("CREATE") AndAlso t.Accept("LOGIN") Then
                     CreateLogin(session, t, result)
                 ElseIf t.Accept("EXEC") OrElse t.Accept("EXECUTE") Then
@@ -207,6 +207,8 @@ Public Module Server
             Catch ex As SyntaxException
                 result.Errors.Clear()
                 result.Fail(ex.Number, ex.Message)
+            Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is UnauthorizedAccessException
+                result.Fail(3634, "The operating system returned the error '" & ex.Message & "' while attempting '" & text.Split(" "c)(0) & "'.")
             End Try
         End SyncLock
         Return result

@@ -26,7 +26,7 @@ Public Class TdsSession
     Public Sub Run()
         Try
             Do
-                Dim type, status As Byte
+                Dim type As Byte = 0, status As Byte = 0
                 Dim message As Byte() = ReadMessage(type, status)
                 If message Is Nothing Then Exit Do
                 If (status And &H8) <> 0 Then Database = mLoginDatabase ' RESETCONNECTION
@@ -40,6 +40,8 @@ Public Class TdsSession
                 End Select
             Loop
         Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is ObjectDisposedException OrElse TypeOf ex Is SocketException
+        Catch ex As Exception
+            Console.Error.WriteLine("Connection closed: " & ex.Message)
         Finally
             Server.EndSession(Me)
             mClient.Close()

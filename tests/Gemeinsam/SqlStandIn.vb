@@ -24,11 +24,7 @@ Public Module SqlStandIn
 
     Public Sub Starten()
         mDatenordner = NeuerOrdner()
-        Dim ordner As String = AppDomain.CurrentDomain.BaseDirectory
-        Do Until File.Exists(Path.Combine(ordner, "stubs", "bin", "SqlServerStandIn.exe"))
-            ordner = Path.GetDirectoryName(ordner.TrimEnd("/"c))
-        Loop
-        Dim info As New ProcessStartInfo("mono", """" & Path.Combine(ordner, "stubs", "bin", "SqlServerStandIn.exe") & """ DataFolder=" & mDatenordner & " AdminPassword=" & AdminPasswort) With
+        Dim info As New ProcessStartInfo("mono", """" & Projektdatei("stubs", "bin", "SqlServerStandIn.exe") & """ DataFolder=" & mDatenordner & " AdminPassword=" & AdminPasswort) With
             {.UseShellExecute = False, .RedirectStandardOutput = True}
         mProzess = Process.Start(info)
         Dim zeile As String = mProzess.StandardOutput.ReadLine()
@@ -46,6 +42,15 @@ Public Module SqlStandIn
             If Directory.Exists(quelle) Then Process.Start("ln", "-s " & quelle & " " & link).WaitForExit()
         Next
     End Sub
+
+    ''' <summary> A file of this repository, found upwards from the tests' folder. </summary>
+    Public Function Projektdatei(ParamArray pTeile As String()) As String
+        Dim ordner As String = AppDomain.CurrentDomain.BaseDirectory
+        Do Until File.Exists(Path.Combine({ordner}.Concat(pTeile).ToArray()))
+            ordner = Path.GetDirectoryName(ordner.TrimEnd("/"c))
+        Loop
+        Return Path.Combine({ordner}.Concat(pTeile).ToArray())
+    End Function
 
     ''' <summary> Opens a connection to the stand-in; Nothing when the login is refused. </summary>
     Public Function Verbinden(pBenutzer As String, pPasswort As String, Optional pDatenbank As String = "") As SqlConnection

@@ -1,4 +1,3 @@
-Imports System.Data.SqlClient
 Imports System.IO
 Imports Microsoft.Win32
 
@@ -21,22 +20,27 @@ Public Class FrontendTests
         Registry.LocalMachine.DeleteSubKeyTree(gRegKeyPath, False)
     End Sub
 
-    ''' <summary> The program login and its database on the stand-in, as job A2 leaves them. </summary>
+    ''' <summary> The program login and its database on the stand-in, made by job A2 of the database setup. </summary>
     Private Shared Sub DatenbankAnlegen(pDatenbank As String, pBenutzer As String)
-        Dim ordner As String = AppDomain.CurrentDomain.BaseDirectory
-        Do Until File.Exists(Path.Combine(ordner, "stubs", "KPPPT606", "SQLDB", "KPPPTLeer606.bak"))
-            ordner = Path.GetDirectoryName(ordner.TrimEnd("/"c))
-        Loop
-        Using verbindung = Verbinden(AdminLogin, AdminPasswort)
-            For Each befehl In {"CREATE LOGIN [" & pBenutzer & "] WITH PASSWORD = N'" & Passwort & "'",
-                                "RESTORE DATABASE [" & pDatenbank & "] FROM DISK = '" & Path.Combine(ordner, "stubs", "KPPPT606", "SQLDB", "KPPPTLeer606.bak") & "' WITH MOVE 'KPPPT' TO '" &
-                                Path.Combine(Datenordner(), pDatenbank & ".mdf") & "', MOVE 'KPPPT_log' TO '" & Path.Combine(Datenordner(), pDatenbank & ".ldf") & "'",
-                                "EXEC sys.sp_defaultdb '" & pBenutzer & "', '" & pDatenbank & "'"}
-                Using kommando As New SqlCommand(befehl, verbindung)
-                    kommando.ExecuteNonQuery()
-                End Using
-            Next
-        End Using
+        Dim tmp As String = Environment.GetEnvironmentVariable("Tmp")
+        Environment.SetEnvironmentVariable("Tmp", NeuerOrdner())
+        Ausfuehren(Sub()
+                       Dim formulare = SetupKPPPT_Netz.My.MyProject.Forms
+                       formulare.Setup.Show()
+                       formulare.Setup.KPPDB.PerformClick()
+                       With formulare.SQLAnbindung
+                           .txtUserID.Text = AdminLogin
+                           .txtPwd.Text = AdminPasswort
+                           .DBName.Text = pDatenbank
+                           .DBBenutzer.Text = pBenutzer
+                           .DBPasswort.Text = Passwort
+                           .DBPasswortWiederholung.Text = Passwort
+                           .InstallDB.PerformClick()
+                       End With
+                       formulare.Setup.Close()
+                   End Sub)
+        SetupKPPPT_Netz.AllgemeineFunktionen.gLogW.Dispose()
+        Environment.SetEnvironmentVariable("Tmp", tmp)
     End Sub
 
     ''' <summary> Starts Setup, opens FrontendInstallieren and fills it in. </summary>
