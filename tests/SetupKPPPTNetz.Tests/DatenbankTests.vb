@@ -1,4 +1,5 @@
 Imports System.IO
+Imports Microsoft.Win32
 
 ''' <summary> Jobs A1 to A5: the database setup through its own forms and module. </summary>
 Public Class DatenbankTests
@@ -83,6 +84,20 @@ Public Class DatenbankTests
             Assert.Equal("KPPA2", verbindung.Database)
         End Using
         Assert.Empty(Meldungen)
+    End Sub
+
+    <Fact>
+    Public Sub A2_Datenordner_ohne_DefaultData_aus_SQLDataRoot()
+        Const schluessel As String = "SOFTWARE\Microsoft\Microsoft SQL Server\MSSQL15.SQLEXPRESS\MSSQLServer"
+        Dim vorher As Object = Registry.LocalMachine.OpenSubKey(schluessel).GetValue("DefaultData")
+        Registry.LocalMachine.OpenSubKey(schluessel, True).DeleteValue("DefaultData")
+        Try
+            LogDatei_Bereitstellen()
+            Assert.Equal(Datenordner() & "\DATA\", GetDataRoot("SQLEXPRESS", "DefaultData"))
+            Assert.Equal(Path.Combine(Datenordner(), "Log"), GetDataRoot("SQLEXPRESS", "DefaultLog"))
+        Finally
+            Registry.LocalMachine.OpenSubKey(schluessel, True).SetValue("DefaultData", vorher)
+        End Try
     End Sub
 
     <Fact>

@@ -43,7 +43,7 @@ Public Class SetupTests
     End Sub
 
     <Fact>
-    Public Sub B1_Treiberpruefung_gibt_nur_fehlende_Treiber_frei()
+    Public Sub B1_Systempruefung_gibt_nur_Fehlendes_an()
         Treiber(False, False)
         Ausfuehren(Sub()
                        Formular().Show()
@@ -57,12 +57,22 @@ Public Class SetupTests
 
         Environment.SetEnvironmentVariable("Tmp", NeuerOrdner())
         Treiber(True, True)
-        Ausfuehren(Sub()
-                       Formular().Show()
-                       Assert.False(Formular().MSSQLOLEDB.Enabled)
-                       Assert.False(Formular().MSSQLODBC.Enabled)
-                   End Sub)
+        Using access = Registry.ClassesRoot.CreateSubKey("Access.Application\CurVer")
+            access.SetValue("", "Access.Application.16")
+        End Using
+        Try
+            Ausfuehren(Sub()
+                           Formular().Show()
+                           Assert.False(Formular().MSSQLOLEDB.Enabled)
+                           Assert.False(Formular().MSSQLODBC.Enabled)
+                           Assert.DoesNotContain("Runtime-Version", Formular().OfficePfad.Text)
+                       End Sub)
+        Finally
+            Registry.ClassesRoot.DeleteSubKeyTree("Access.Application", False)
+        End Try
         Assert.Equal("MSOLEDBSQL", gProvider)
+        gLogW.Dispose()
+        Assert.Contains("MS Access Version 16 gefunden", File.ReadAllText(gLogdatei))
     End Sub
 
     <Fact>
