@@ -52,6 +52,22 @@ Public Module SqlStandIn
         Return Path.Combine({ordner}.Concat(pTeile).ToArray())
     End Function
 
+    ''' <summary> Starts the database setup, opens SQLAnbindung (KPPPT-Datenbank erstellen) and fills it in. </summary>
+    Public Function AnbindungAusfuellen(pDatenbank As String, pBenutzer As String, pPasswort As String) As SetupKPPPT_Netz.SQLAnbindung
+        Dim formulare = SetupKPPPT_Netz.My.MyProject.Forms
+        formulare.Setup.Show()
+        formulare.Setup.KPPDB.PerformClick()
+        With formulare.SQLAnbindung
+            .txtUserID.Text = AdminLogin
+            .txtPwd.Text = AdminPasswort
+            .DBName.Text = pDatenbank
+            .DBBenutzer.Text = pBenutzer
+            .DBPasswort.Text = pPasswort
+            .DBPasswortWiederholung.Text = pPasswort
+        End With
+        Return formulare.SQLAnbindung
+    End Function
+
     ''' <summary> Opens a connection to the stand-in; Nothing when the login is refused. </summary>
     Public Function Verbinden(pBenutzer As String, pPasswort As String, Optional pDatenbank As String = "") As SqlConnection
         Dim verbindung As New SqlConnection("Data Source=" & Instanz & ";User ID=" & pBenutzer & ";Password=" & pPasswort & ";Pooling=false" &

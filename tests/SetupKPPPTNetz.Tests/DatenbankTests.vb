@@ -16,25 +16,9 @@ Public Class DatenbankTests
         If gLogW IsNot Nothing Then gLogW.Dispose()
     End Sub
 
-    ''' <summary> Starts Setup, opens SQLAnbindung (KPPPT-Datenbank erstellen) and fills it in. </summary>
-    Private Function Anbindung(pDatenbank As String, pBenutzer As String) As SQLAnbindung
-        Dim formulare = SetupKPPPT_Netz.My.MyProject.Forms
-        formulare.Setup.Show()
-        formulare.Setup.KPPDB.PerformClick()
-        With formulare.SQLAnbindung
-            .txtUserID.Text = AdminLogin
-            .txtPwd.Text = AdminPasswort
-            .DBName.Text = pDatenbank
-            .DBBenutzer.Text = pBenutzer
-            .DBPasswort.Text = Passwort
-            .DBPasswortWiederholung.Text = Passwort
-        End With
-        Return formulare.SQLAnbindung
-    End Function
-
     Private Sub Installieren(pDatenbank As String, pBenutzer As String, Optional pSicherung As String = "")
         Ausfuehren(Sub()
-                       Dim f As SQLAnbindung = Anbindung(pDatenbank, pBenutzer)
+                       Dim f As SQLAnbindung = AnbindungAusfuellen(pDatenbank, pBenutzer, Passwort)
                        If pSicherung <> "" Then
                            f.MusterDB.Checked = False
                            f.Sicherungpfad.Text = pSicherung
@@ -68,7 +52,7 @@ Public Class DatenbankTests
     <Fact>
     Public Sub A2_legt_Datenbank_mit_Testzeitraum_an()
         Ausfuehren(Sub()
-                       Dim f As SQLAnbindung = Anbindung("KPPA2", "kppa2")
+                       Dim f As SQLAnbindung = AnbindungAusfuellen("KPPA2", "kppa2", Passwort)
                        Assert.Contains(Instanz, SetupKPPPT_Netz.My.MyProject.Forms.Setup.OfficePfad.Text)
                        Assert.Equal(Instanz, f.MeineServer.Text)
                        Assert.Equal(Path.Combine(Datenordner(), "DATA"), f.Datenpfad.Text)
@@ -104,7 +88,7 @@ Public Class DatenbankTests
     Public Sub A2_weist_falsche_Schluessel_ab()
         For Each schluessel In {({"11111", "1111", "111111", "111"}), ({"123", "", "", ""})}
             Ausfuehren(Sub()
-                           Dim f As SQLAnbindung = Anbindung("KPPKEY", "kppkey")
+                           Dim f As SQLAnbindung = AnbindungAusfuellen("KPPKEY", "kppkey", Passwort)
                            f.T1.Text = schluessel(0)
                            f.T2.Text = schluessel(1)
                            f.T3.Text = schluessel(2)
@@ -123,7 +107,7 @@ Public Class DatenbankTests
     <Fact>
     Public Sub A2_prueft_Eingaben_und_Anmeldung()
         Ausfuehren(Sub()
-                       Dim f As SQLAnbindung = Anbindung("KPPIN", "kppin")
+                       Dim f As SQLAnbindung = AnbindungAusfuellen("KPPIN", "kppin", Passwort)
                        f.DBPasswortWiederholung.Text = "anders"
                        f.InstallDB.PerformClick()
                        f.DBPasswortWiederholung.Text = Passwort

@@ -25,19 +25,8 @@ Public Class FrontendTests
         Dim tmp As String = Environment.GetEnvironmentVariable("Tmp")
         Environment.SetEnvironmentVariable("Tmp", NeuerOrdner())
         Ausfuehren(Sub()
-                       Dim formulare = SetupKPPPT_Netz.My.MyProject.Forms
-                       formulare.Setup.Show()
-                       formulare.Setup.KPPDB.PerformClick()
-                       With formulare.SQLAnbindung
-                           .txtUserID.Text = AdminLogin
-                           .txtPwd.Text = AdminPasswort
-                           .DBName.Text = pDatenbank
-                           .DBBenutzer.Text = pBenutzer
-                           .DBPasswort.Text = Passwort
-                           .DBPasswortWiederholung.Text = Passwort
-                           .InstallDB.PerformClick()
-                       End With
-                       formulare.Setup.Close()
+                       AnbindungAusfuellen(pDatenbank, pBenutzer, Passwort).InstallDB.PerformClick()
+                       SetupKPPPT_Netz.My.MyProject.Forms.Setup.Close()
                    End Sub)
         SetupKPPPT_Netz.AllgemeineFunktionen.gLogW.Dispose()
         Environment.SetEnvironmentVariable("Tmp", tmp)
