@@ -12,8 +12,6 @@ End Enum
 
 Public Enum ConnectModeEnum
     adModeUnknown = 0
-    adModeRead = 1
-    adModeWrite = 2
     adModeReadWrite = 3
 End Enum
 
