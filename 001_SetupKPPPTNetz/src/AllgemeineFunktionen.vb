@@ -282,9 +282,8 @@ Module AllgemeineFunktionen
 
                     gLogW.WriteLine("[" & DateTime.Now.ToString & "] Datenbank " & gSQLDBNAme & " konnte nicht angelegt werden. Fehler: " & SQLEX.ErrorCode.ToString & " " & SQLEX.Message.ToString)
 
-                    ' On Cancel nothing exits. The steps after this Select still run against the
-                    ' database already on the server, including default database, owner and
-                    ' licence.
+                    ' On Cancel the install stops here, so the database already on the server
+                    ' keeps its default database, owner and licence.
                     If MsgBox("Auf dem ausgewählten Server existiert bereits eine Datenbank mit dem Namen " & gSQLDBNAme & ". " &
                       "Wollen Sie diese Datenbank überschreiben? Alle Daten in der bestehenden Datenbank werden gelöscht!", MsgBoxStyle.OkCancel) = MsgBoxResult.Ok Then
                         Try
@@ -304,6 +303,12 @@ Module AllgemeineFunktionen
                             MeldungAnzeigenSQL("Datenbank erstellen abgebrochen.", 100)
                             Exit Sub
                         End Try
+                    Else
+                        gLogW.WriteLine("[" & DateTime.Now.ToString & "] Datenbank " & gSQLDBNAme & " wird nicht ersetzt, Datenbank erstellen abgebrochen.")
+                        vverbSQL.Close()
+                        vverbSQL = Nothing
+                        MeldungAnzeigenSQL("Datenbank erstellen abgebrochen.", 100)
+                        Exit Sub
                     End If
 
                 Case 3634
@@ -320,7 +325,7 @@ Module AllgemeineFunktionen
 
                 ' 3154 means the existing database of this name is not the one the backup set came
                 ' from. Here too, only the retry WITH REPLACE after confirmation overwrites it. On
-                ' Cancel the later steps run against the existing database.
+                ' Cancel the install stops and the existing database stays as it is.
                 Case 3154
 
                     gLogW.WriteLine("[" & DateTime.Now.ToString & "] Datenbank " & gSQLDBNAme & " konnte nicht angelegt werden. Fehler: " & SQLEX.ErrorCode.ToString & " " & SQLEX.Message.ToString)
@@ -345,6 +350,12 @@ Module AllgemeineFunktionen
                             MeldungAnzeigenSQL("Datenbank erstellen abgebrochen.", 100)
                             Exit Sub
                         End Try
+                    Else
+                        gLogW.WriteLine("[" & DateTime.Now.ToString & "] Datenbank " & gSQLDBNAme & " wird nicht ersetzt, Datenbank erstellen abgebrochen.")
+                        vverbSQL.Close()
+                        vverbSQL = Nothing
+                        MeldungAnzeigenSQL("Datenbank erstellen abgebrochen.", 100)
+                        Exit Sub
                     End If
 
                 Case Else

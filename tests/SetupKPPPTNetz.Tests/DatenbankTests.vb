@@ -145,10 +145,8 @@ Public Class DatenbankTests
         Installieren("KPPA3B", "kppa3b")
 
         Assert.Contains("stammt nicht von dieser Datenbank", Meldungen.Single())
-        Dim inhalt As String() = Zeilen(Datei("KPPA3B"))
-        Assert.Equal("Row" & vbTab & "Kunde 1", inhalt(1))
-        ' As coded, the later steps still run: the trial is written into the kept database.
-        Assert.StartsWith("Row" & vbTab & "\N" & vbTab, inhalt(0))
+        ' The kept database keeps its licence: no trial is written into it.
+        Assert.Equal({"Row" & vbTab & "Lizenz" & vbTab & "Datum", "Row" & vbTab & "Kunde 1"}, Zeilen(Datei("KPPA3B")))
     End Sub
 
     <Fact>
