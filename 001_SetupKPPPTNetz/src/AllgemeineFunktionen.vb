@@ -205,7 +205,7 @@ Module AllgemeineFunktionen
         If SQLAnbindung.chkIntSec.Checked Then
             vVerbStr = "Integrated Security=SSPI;Data Source=" & pServerPort
         Else
-            vVerbStr = "Password=" & pPW & ";User ID=" & pUserID & ";Data Source=" & pServerPort
+            vVerbStr = (New SqlConnectionStringBuilder With {.Password = pPW, .UserID = pUserID, .DataSource = pServerPort}).ConnectionString
         End If
         Try
             vverbSQL.ConnectionString = vVerbStr
@@ -294,7 +294,7 @@ Module AllgemeineFunktionen
                         Catch EXSQL As SqlException
 
                             MsgBox("Die Datenbank " & gSQLDBNAme & " konnte aufgrund Fehlers nicht angelegt werden, bitte kontrollieren Sie das Installationsprotokoll. " _
-                                   & " Fehler: " & SQLEX.Message.ToString)
+                                   & " Fehler: " & EXSQL.Message.ToString)
                             gLogW.WriteLine("[" & DateTime.Now.ToString & "] Datenbank " & gSQLDBNAme & " konnte nicht ersetzt werden. Fehler: " & EXSQL.ErrorCode.ToString & " " & EXSQL.Message.ToString)
 
                             gFehler = gFehler + 1
@@ -341,7 +341,7 @@ Module AllgemeineFunktionen
                         Catch EXSQL As SqlException
 
                             MsgBox("Die Datenbank " & gSQLDBNAme & " konnte aufgrund Fehlers nicht angelegt werden, bitte kontrollieren Sie das Installationsprotokoll. " _
-                                   & " Fehler: " & SQLEX.Message.ToString)
+                                   & " Fehler: " & EXSQL.Message.ToString)
                             gLogW.WriteLine("[" & DateTime.Now.ToString & "] Datenbank " & gSQLDBNAme & " konnte nicht ersetzt werden. Fehler: " & EXSQL.ErrorCode.ToString & " " & EXSQL.Message.ToString)
 
                             gFehler = gFehler + 1
@@ -517,7 +517,7 @@ Module AllgemeineFunktionen
         ' run. Without Initial Catalog, SQL Server opens the login's default database and refuses
         ' the login if that database is missing. So a server counts only where the login and its
         ' default database both exist. gSQLUser and gSQLPasswort must be set before this runs.
-        vverbstr = "Password=" & gSQLPasswort & ";User ID=" & gSQLUser & ";Data Source=" & pServermitPort
+        vverbstr = (New SqlConnectionStringBuilder With {.Password = gSQLPasswort, .UserID = gSQLUser, .DataSource = pServermitPort}).ConnectionString
 
 
         verbsimp.ConnectionString = vverbstr
@@ -574,7 +574,7 @@ Module AllgemeineFunktionen
             ' database being dropped.
             vverbstr = "Integrated Security=SSPI;Data Source=" & pServer & ";Initial Catalog=master"
         Else
-            vverbstr = "Password=" & pPW & ";User ID=" & pUserID & ";Data Source=" & pServer & ";Initial Catalog=master"
+            vverbstr = (New SqlConnectionStringBuilder With {.Password = pPW, .UserID = pUserID, .DataSource = pServer, .InitialCatalog = "master"}).ConnectionString
         End If
         vverbSQL.ConnectionString = vverbstr
 
@@ -608,6 +608,7 @@ Module AllgemeineFunktionen
             gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & "Datenbankmodus auf Single User umstellen fehlgeschlagen. Fehler: " & Err.Number & " " & Err.Description)
             gFehler = gFehler + 1
             Err.Clear()
+            vverbSQL.Close()
             UnInstall.Fortschritt.Value = 0
             UnInstall.Fortschritt.Visible = False
             Exit Sub

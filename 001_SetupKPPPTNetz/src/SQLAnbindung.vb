@@ -61,8 +61,8 @@ Public Class SQLAnbindung
         ' instance defaults on every call, overwriting any folder chosen earlier.
         If MeineServer.Text.ToString <> "" Then
             InstallDB.Enabled = True
-            txtUserID.Enabled = True
-            txtPwd.Enabled = True
+            txtUserID.Enabled = Not chkIntSec.Checked
+            txtPwd.Enabled = Not chkIntSec.Checked
             chkIntSec.Enabled = True
             InstallDB.Enabled = True
             Instance = FindInstance(MeineServer.Text)

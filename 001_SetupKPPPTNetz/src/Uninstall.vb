@@ -95,8 +95,8 @@ Public Class UnInstall
         ' When data displays in the text box set appropriate
         ' input aid data
         If MeineServer.Text <> "" Then
-            txtUserID.Enabled = True
-            txtPwd.Enabled = True
+            txtUserID.Enabled = Not chkIntSec.Checked
+            txtPwd.Enabled = Not chkIntSec.Checked
             chkIntSec.Enabled = True
 
             FindInstance(MeineServer.Text)
@@ -136,8 +136,8 @@ Public Class UnInstall
             ' must pick or type a server, which calls Felder_oeffnen.
             If MeineServer.Items.Count = 1 Then
                 MeineServer.SelectedItem = MeineServer.Items.Item(0)
-                txtUserID.Enabled = True
-                txtPwd.Enabled = True
+                txtUserID.Enabled = Not chkIntSec.Checked
+                txtPwd.Enabled = Not chkIntSec.Checked
                 chkIntSec.Enabled = True
                 UnInstallDB.Enabled = True
             Else
