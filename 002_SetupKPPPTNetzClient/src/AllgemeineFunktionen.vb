@@ -199,19 +199,20 @@ Module AllgemeineFunktionen
     End Sub
 
     Public Sub RechteVergebenOrdner(pPfad As String)
-        'Vollzugriff auf "jeder" für Programmordner setzen
+        'Recht "Ändern" (kein Vollzugriff) auf "jeder" nur für den Programmordner selbst setzen:
+        'Dateien anlegen ja, vorhandene Programmdateien löschen, ersetzen oder Rechte ändern nein
         Dim sid As New SecurityIdentifier(WellKnownSidType.WorldSid, Nothing)
         Dim lPfad As String = Left(pPfad, Len(pPfad) - 1)
-        Dim accessRule As FileSystemAccessRule = New FileSystemAccessRule(sid, FileSystemRights.FullControl, AccessControlType.Allow)
+        Dim accessRule As FileSystemAccessRule = New FileSystemAccessRule(sid, FileSystemRights.Modify, AccessControlType.Allow)
         Dim dSecurity As New DirectorySecurity(lPfad, AccessControlSections.Group)
         dSecurity.AddAccessRule(accessRule)
         IO.Directory.SetAccessControl(lPfad, dSecurity)
         If Err.Number <> 0 Then
-            gLogW.WriteLine("[" & DateTime.Now.ToString & "] KPPPT Auf " & lPfad & " konnte kein Vollzugriff gewährt werden. Fehler: " & Err.Number & " " & Err.Description)
+            gLogW.WriteLine("[" & DateTime.Now.ToString & "] KPPPT Auf " & lPfad & " konnte das Recht Ändern nicht gewährt werden. Fehler: " & Err.Number & " " & Err.Description)
             gFehler = gFehler + 1
             Err.Clear()
         Else
-            gLogW.WriteLine("[" & DateTime.Now.ToString & "] KPPPT Auf " & lPfad & " wurde Vollzugriff gewährt.")
+            gLogW.WriteLine("[" & DateTime.Now.ToString & "] KPPPT Auf " & lPfad & " wurde das Recht Ändern gewährt.")
         End If
     End Sub
 
