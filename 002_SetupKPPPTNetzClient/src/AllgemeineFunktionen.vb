@@ -254,13 +254,15 @@ Module AllgemeineFunktionen
         gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & pWas & "-Verknüpfung wurde angelegt.")
 
         ObRegProv.SetStringValue(HKEY_LOCAL_MACHINE, gRegKeyPath, pWas & "Link", targetDir & "\KPP Prüfungstool SQL.lnk")
-        gLogW.WriteLine("[" & DateTime.Now.ToString & "] Eintrag in Registry für " & pWas & "Link: " & myKey.GetValue(pWas & "Link"))
+        gLogW.WriteLine("[" & DateTime.Now.ToString & "] Eintrag in Registry für " & pWas & "Link: " & myKey?.GetValue(pWas & "Link"))
+        If Not myKey Is Nothing Then myKey.Close()
 
         Desktop_aktualisieren.WinApi.RefreshDesktop()
 
         Return rueckgabe
 
-L5:     gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & pWas & "-Verknüpfung konnte nicht angelegt werden, Fehler: " & Err.Number & " " & Err.Description)
+L5:     If Not myKey Is Nothing Then myKey.Close()
+        gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & pWas & "-Verknüpfung konnte nicht angelegt werden, Fehler: " & Err.Number & " " & Err.Description)
         gFehler = gFehler + 1
         Return 2
 
@@ -309,7 +311,7 @@ L5:     gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & pWas & "-Verknüpfu
 
         On Error Resume Next
 
-        strCon = "Password=" & gSQLPasswort & ";User ID=" & gSQLUser & ";Data Source=" & pServermitPort
+        strCon = (New SqlConnectionStringBuilder With {.Password = gSQLPasswort, .UserID = gSQLUser, .DataSource = pServermitPort, .InitialCatalog = gSQLDBNAme}).ConnectionString
         sqlCN.ConnectionString = strCon
         sqlCN.Open()
         If Err.Number = 0 Then
@@ -413,7 +415,7 @@ L5:     gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & pWas & "-Verknüpfu
         Dim cnTestCon As ADODB.Connection
         cnTestCon = New ADODB.Connection
         gLogW.WriteLine("[" & DateTime.Now.ToString & "] Testverbindung zum Server herstellen...")
-        Dim strConn As String = "Provider=" & pProvider & ";Password=" & gSQLPasswort & ";Persist Security Info=True;User ID=" & gSQLUser & ";Initial Catalog=" & gSQLDBNAme & ";Data Source=" & pServer
+        Dim strConn As String = "Provider=" & pProvider & ";" & (New SqlConnectionStringBuilder With {.Password = gSQLPasswort, .PersistSecurityInfo = True, .UserID = gSQLUser, .InitialCatalog = gSQLDBNAme, .DataSource = pServer}).ConnectionString
         Dim strConnLog As String = "Provider=" & pProvider & ";Password=*****;Persist Security Info=True;User ID=" & gSQLUser & ";Initial Catalog=" & gSQLDBNAme & ";Data Source=" & pServer
         cnTestCon.CursorLocation = CursorLocationEnum.adUseClient
         cnTestCon.Mode = ADODB.ConnectModeEnum.adModeReadWrite
@@ -460,6 +462,7 @@ L5:     gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & pWas & "-Verknüpfu
             If Err.Number <> 0 Then
                 gLogW.WriteLine("[" & DateTime.Now.ToString & "] Programmordner konnte nicht gelöscht werden. Fehler: " & Err.Number & " " & Err.Description)
                 gFehler = gFehler + 1
+                Err.Clear()
             Else
                 gLogW.WriteLine("[" & DateTime.Now.ToString & "] Programmordner wurde gelöscht.")
             End If
@@ -472,6 +475,7 @@ L5:     gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & pWas & "-Verknüpfu
             If Err.Number <> 0 Then
                 gLogW.WriteLine("[" & DateTime.Now.ToString & "] Desktop-Verknüpfung konnte nicht gelöscht werden. Fehler: " & Err.Number & " " & Err.Description)
                 gFehler = gFehler + 1
+                Err.Clear()
             Else
                 gLogW.WriteLine("[" & DateTime.Now.ToString & "] Desktop-Verknüpfung wurde gelöscht.")
             End If
@@ -484,6 +488,7 @@ L5:     gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & pWas & "-Verknüpfu
             If Err.Number <> 0 Then
                 gLogW.WriteLine("[" & DateTime.Now.ToString & "] Startmenü-Verknüpfung konnte nicht gelöscht werden. Fehler: " & Err.Number & " " & Err.Description)
                 gFehler = gFehler + 1
+                Err.Clear()
             Else
                 gLogW.WriteLine("[" & DateTime.Now.ToString & "] Startmenü-Verknüpfung wurde gelöscht.")
             End If
@@ -496,6 +501,7 @@ L5:     gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & pWas & "-Verknüpfu
         If Err.Number <> 0 Then
             gLogW.WriteLine("[" & DateTime.Now.ToString & "] Registry-Eintrag SOFTWARE\LORDAVEX\KPPPTSQL im Zweig LocalMachine konnte nicht gelöscht werden. Fehler: " & Err.Number & " " & Err.Description)
             gFehler = gFehler + 1
+            Err.Clear()
         Else
             gLogW.WriteLine("[" & DateTime.Now.ToString & "] Registry-Eintrag SOFTWARE\LORDAVEX\KPPPTSQL im Zweig LocalMachine wurde gelöscht.")
         End If
@@ -523,6 +529,7 @@ L5:     gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & pWas & "-Verknüpfu
 
         Dim rk As Microsoft.Win32.RegistryKey = Registry.LocalMachine.OpenSubKey(gRegKeyPath)
         If Not rk Is Nothing Then
+            rk.Close()
             Return True
         Else
             Return False

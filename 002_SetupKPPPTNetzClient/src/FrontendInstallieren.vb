@@ -29,8 +29,9 @@ Public Class FrontendInstallieren
         Dim Programmpfad As String
         Dim objConnection As New ADODB.Connection
 
-        ' From here on a failing statement falls through to the next one; Err is read only after
-        ' the registry write, so earlier errors (including GetObject) are counted there as well.
+        ' From here on a failing statement falls through to the next one; Err is read after the
+        ' registry write (earlier errors, including GetObject, are counted there as well), after
+        ' the templates and after the ini file.
         On Error Resume Next
         'Prüfungen
 
@@ -155,6 +156,11 @@ Public Class FrontendInstallieren
             For Each f In arrf
                 DateiKopieren(LOCHome, gInstallPfad, f.Name)
             Next f
+            If Err.Number <> 0 Then
+                gLogW.WriteLine("[" & System.DateTime.Now().ToString() & "] Vorlagen konnten nicht kopiert werden, Fehler: " & Err.Description)
+                gFehler = gFehler + 1
+                Err.Clear()
+            End If
         End If
 
         MeldungAnzeigen("Shell-Objekte anlegen...", 50)
@@ -178,6 +184,11 @@ Public Class FrontendInstallieren
         MeldungAnzeigen("Verbindung zur Datenbank eintragen...", 90)
 
         IniDateiSchreiben()
+        If Err.Number <> 0 Then
+            gLogW.WriteLine("[" & System.DateTime.Now().ToString() & "] INI-Datei konnte nicht erstellt werden, Fehler: " & Err.Description)
+            gFehler = gFehler + 1
+            Err.Clear()
+        End If
         'Aufräumen !!!
         objReg = Nothing
         MeldungAnzeigen("Fertig!", 100)
