@@ -376,7 +376,7 @@ Module AllgemeineFunktionen
         gLogW.WriteLine("[" & DateTime.Now.ToString & "] Standarddatenbank für KPPPT-Benutzer wird angelegt...")
 
         ' With the new database as the login's default, its connections open there without Initial
-        ' Catalog. ProgrammDBVorhanden relies on this.
+        ' Catalog.
         vSQLBefehl.CommandText = "EXEC sys.sp_defaultdb '" & fSQLText(gSQLUser) & "', '" & fSQLText(gSQLDBNAme) & "'"
         Try
             vSQLBefehl.ExecuteNonQuery()
@@ -514,10 +514,10 @@ Module AllgemeineFunktionen
 
 
         ' Only checks that the program login can connect with the stored password, and no query is
-        ' run. Without Initial Catalog, SQL Server opens the login's default database and refuses
-        ' the login if that database is missing. So a server counts only where the login and its
-        ' default database both exist. gSQLUser and gSQLPasswort must be set before this runs.
-        vverbstr = (New SqlConnectionStringBuilder With {.Password = gSQLPasswort, .UserID = gSQLUser, .DataSource = pServermitPort}).ConnectionString
+        ' run. With the database as Initial Catalog, SQL Server refuses the login if that database
+        ' is missing. So a server counts only where the login and the database both exist.
+        ' gSQLUser, gSQLPasswort and gSQLDBNAme must be set before this runs.
+        vverbstr = (New SqlConnectionStringBuilder With {.Password = gSQLPasswort, .UserID = gSQLUser, .DataSource = pServermitPort, .InitialCatalog = gSQLDBNAme}).ConnectionString
 
 
         verbsimp.ConnectionString = vverbstr
