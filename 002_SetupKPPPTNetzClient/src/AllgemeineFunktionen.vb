@@ -217,12 +217,11 @@ Module AllgemeineFunktionen
     End Sub
 
     Public Function VerknuepfungenAnlegen(pWas As String) As Integer 'pWas enthält "Desktop" für Desktopverknüpfung sonst Startmenü
-        On Error GoTo L5
+        On Error GoTo Fehlerbehandlung
         Dim ObRegProv, objShell, objLink As Object
         Dim targetDir, targetPath As String
         Dim myKey As Microsoft.Win32.RegistryKey = Registry.LocalMachine.OpenSubKey(gRegKeyPath)
         Dim rueckgabe As Integer = 0
-        On Error GoTo L5
         gLogW.WriteLine("[" & DateTime.Now.ToString & "] Frontendsuche...")
         targetPath = gInstallPfad & "KPPPT.accde"
 
@@ -261,7 +260,7 @@ Module AllgemeineFunktionen
 
         Return rueckgabe
 
-L5:     If Not myKey Is Nothing Then myKey.Close()
+Fehlerbehandlung: If Not myKey Is Nothing Then myKey.Close()
         gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & pWas & "-Verknüpfung konnte nicht angelegt werden, Fehler: " & Err.Number & " " & Err.Description)
         gFehler = gFehler + 1
         Return 2
@@ -340,7 +339,7 @@ L5:     If Not myKey Is Nothing Then myKey.Close()
     End Function
 
     Public Sub System_pruefen()
-        Dim AppPath, StrOffice As String
+        Dim StrOffice As String
 
         gLogW.WriteLine("[" & DateTime.Now.ToString & "] Systemprüfung...")
 
@@ -349,8 +348,6 @@ L5:     If Not myKey Is Nothing Then myKey.Close()
         Setup.Show()
         Application.DoEvents()
         Setup.Enabled = False
-
-        AppPath = New System.IO.FileInfo(System.Windows.Forms.Application.ExecutablePath).DirectoryName & "\"
 
         StrOffice = GetMSAccessInformation()
         If StrOffice.Contains("Fehler") Then

@@ -21,13 +21,11 @@ Public Class FrontendInstallieren
 
         Dim strRegServer As String
         Dim strFolder As String
-        Dim strANZName As String
         Dim objReg As Object
         Dim strexportfolder As String
-        Dim LOCorig As String
-        Dim LOCHome As String
+        Dim Logospfad As String
+        Dim Vorlagenpfad As String
         Dim Programmpfad As String
-        Dim objConnection As New ADODB.Connection
 
         ' From here on a failing statement falls through to the next one; Err is read after the
         ' registry write (earlier errors, including GetObject, are counted there as well), after
@@ -75,9 +73,9 @@ Public Class FrontendInstallieren
 
         ' Source files are taken from the KPPPT606 folder next to the setup executable; Logos and
         ' Vorlagen lie below it.
-        Programmpfad = (New System.IO.FileInfo(Application.ExecutablePath).DirectoryName() & "\KPPPT606\")
-        LOCorig = Programmpfad & "Logos\"
-        LOCHome = Programmpfad & "Vorlagen\"
+        Programmpfad = New System.IO.FileInfo(Application.ExecutablePath).DirectoryName() & gInstallationsOrdner
+        Logospfad = Programmpfad & "Logos\"
+        Vorlagenpfad = Programmpfad & "Vorlagen\"
 
         ' "." addresses WMI on the local machine.
         strRegServer = "."
@@ -86,9 +84,7 @@ Public Class FrontendInstallieren
         ' Ensures exactly one separator before the fixed subfolder, e.g. "C:\Programme" becomes
         ' "C:\Programme\KPPPTSQL\", matching the "\KPPPTSQL" shown next to the field.
         If Strings.Right(gInstallPfad, 1) <> "\" Then gInstallPfad = gInstallPfad & "\"
-        gInstallPfad = gInstallPfad & "KPPPTSQL\"
-
-        strANZName = gInstallPfad & "KPPPT.accde"
+        gInstallPfad = gInstallPfad & gProgrammordner
 
         strexportfolder = Exportpfad.Text
         ' An empty export field ends up as "\", which is how the later PruefeOrdner call
@@ -106,10 +102,10 @@ Public Class FrontendInstallieren
         'Key anlegen (HKEY_LOCAL_MACHINE)
         MeldungAnzeigen("Installationskey anlegen...", 20)
         ' The key must exist before SetStringValue can write the InstallLocation value under it.
-        objReg.CreateKey(&H80000002, "SOFTWARE\LORDAVEX\KPPPTSQL")
+        objReg.CreateKey(HKEY_LOCAL_MACHINE, gRegKeyPath)
         'Stringvalue eintragen
         With objReg
-            .SetStringValue(&H80000002, "SOFTWARE\LORDAVEX\KPPPTSQL", strFolder, gInstallPfad)
+            .SetStringValue(HKEY_LOCAL_MACHINE, gRegKeyPath, strFolder, gInstallPfad)
         End With
         ' This check covers every error raised since On Error Resume Next, not only CreateKey and
         ' SetStringValue; Err.Clear keeps a later read from counting it again.
@@ -145,16 +141,15 @@ Public Class FrontendInstallieren
 
         If VorlagenLogosKopieren.Checked = True Then
             'Logodateien
-            DateiKopieren(LOCorig, gInstallPfad, "LogoPT.bmp")
-            DateiKopieren(LOCorig, gInstallPfad, "AktivPT.bmp")
+            DateiKopieren(Logospfad, gInstallPfad, "LogoPT.bmp")
+            DateiKopieren(Logospfad, gInstallPfad, "AktivPT.bmp")
             'Vorlagen
-            Dim TDir As New System.IO.DirectoryInfo(LOCHome)
+            Dim TDir As New System.IO.DirectoryInfo(Vorlagenpfad)
             Dim f As System.IO.FileInfo
             ' Only files directly in Vorlagen are copied, all into the root of the install folder;
             ' subfolders are ignored.
-            Dim arrf As System.IO.FileInfo() = TDir.GetFiles()
-            For Each f In arrf
-                DateiKopieren(LOCHome, gInstallPfad, f.Name)
+            For Each f In TDir.GetFiles()
+                DateiKopieren(Vorlagenpfad, gInstallPfad, f.Name)
             Next f
             If Err.Number <> 0 Then
                 gLogW.WriteLine("[" & System.DateTime.Now().ToString() & "] Vorlagen konnten nicht kopiert werden, Fehler: " & Err.Description)
@@ -259,7 +254,7 @@ Public Class FrontendInstallieren
         Me.Close()
     End Sub
 
-    Private Sub KPPAT_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FrontendInstallieren_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Fortschritt.Visible = False
         Meldung.Visible = False
         VorlagenLogosKopieren.Checked = True
