@@ -76,8 +76,8 @@ Module AllgemeineFunktionen
 
 #Region "Funktion holt Datenpfade aus Registry"
     Public Function GetDataRoot(ByRef pInstanzname As String, ByVal pWas As String) As String
-        Dim pInstanz As String = String.Empty
-        Dim pErg As String = String.Empty
+        Dim vInstanz As String = String.Empty
+        Dim vErg As String = String.Empty
 
         gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & "Auslesen " & pWas & " SQL Server aus Registry 32 Bit...")
         'Auslesen aus Registry32
@@ -87,67 +87,67 @@ Module AllgemeineFunktionen
         ' Windows sees the 32-bit view, so a second pass below reads the 64-bit view.
         regKey = Registry.LocalMachine.OpenSubKey(regKeyname)
         If Not regKey Is Nothing Then
-            pInstanz = regKey.GetValue(pInstanzname) & "\"
+            vInstanz = regKey.GetValue(pInstanzname) & "\"
         Else
-            pInstanz = ""
+            vInstanz = ""
         End If
-        ' If the instance-name key is missing, pInstanz stays "" and the key path without an
+        ' If the instance-name key is missing, vInstanz stays "" and the key path without an
         ' instance folder is read.
-        regKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Microsoft SQL Server\" & pInstanz & "MSSQLSERVER")
+        regKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Microsoft SQL Server\" & vInstanz & "MSSQLSERVER")
         If Not regKey Is Nothing Then
-            pErg = regKey.GetValue(pWas)
+            vErg = regKey.GetValue(pWas)
         End If
         ' A missing value comes back as Nothing, which VB compares equal to "". Absence and an
         ' empty value both lead to the fallback.
-        If pErg = "" Then
-            regKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Microsoft SQL Server\" & pInstanz & "Setup")
+        If vErg = "" Then
+            regKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Microsoft SQL Server\" & vInstanz & "Setup")
             If Not regKey Is Nothing Then
-                pErg = regKey.GetValue("SQLDataRoot")
+                vErg = regKey.GetValue("SQLDataRoot")
                 ' SQLDataRoot holds the root folder and "\DATA\" is appended. This branch always
                 ' ends with a backslash, while the value read above is returned as stored.
-                If pErg <> "" Then pErg = pErg & "\DATA\"
-                gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & "Auslesen " & pWas & " SQL Server aus Registry32 erfolgreich: " & pErg)
+                If vErg <> "" Then vErg = vErg & "\DATA\"
+                gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & "Auslesen " & pWas & " SQL Server aus Registry32 erfolgreich: " & vErg)
             Else
-                pErg = ""
+                vErg = ""
                 gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & "Auslesen " & pWas & " SQL Server aus Registry32 nicht erfolgreich.")
             End If
         Else
-            gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & "Auslesen " & pWas & " SQL Server aus Registry32 erfolgreich: " & pErg)
+            gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & "Auslesen " & pWas & " SQL Server aus Registry32 erfolgreich: " & vErg)
         End If
 
         'Auslesen aus Registry64
-        If pErg = "" Then
+        If vErg = "" Then
             gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & "Auslesen " & pWas & " SQL Server aus Registry 64 Bit...")
             regKeyname = "SOFTWARE\Microsoft\Microsoft SQL Server\Instance Names\SQL"
             Dim regKey64 As RegistryKey
             regKey64 = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry64)
             regKey = regKey64.OpenSubKey(regKeyname)
             If Not regKey Is Nothing Then
-                pInstanz = regKey.GetValue(pInstanzname) & "\"
+                vInstanz = regKey.GetValue(pInstanzname) & "\"
             Else
-                pInstanz = ""
+                vInstanz = ""
             End If
-            regKey = regKey64.OpenSubKey("SOFTWARE\Microsoft\Microsoft SQL Server\" & pInstanz & "MSSQLSERVER")
+            regKey = regKey64.OpenSubKey("SOFTWARE\Microsoft\Microsoft SQL Server\" & vInstanz & "MSSQLSERVER")
             If Not regKey Is Nothing Then
-                pErg = regKey.GetValue(pWas)
+                vErg = regKey.GetValue(pWas)
             End If
-            If pErg = "" Then
-                regKey = regKey64.OpenSubKey("SOFTWARE\Microsoft\Microsoft SQL Server\" & pInstanz & "Setup")
+            If vErg = "" Then
+                regKey = regKey64.OpenSubKey("SOFTWARE\Microsoft\Microsoft SQL Server\" & vInstanz & "Setup")
                 If Not regKey Is Nothing Then
-                    pErg = regKey.GetValue("SQLDataRoot")
-                    If pErg <> "" Then pErg = pErg & "\DATA\"
-                    gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & "Auslesen " & pWas & " SQL Server aus Registry64 erfolgreich: " & pErg)
+                    vErg = regKey.GetValue("SQLDataRoot")
+                    If vErg <> "" Then vErg = vErg & "\DATA\"
+                    gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & "Auslesen " & pWas & " SQL Server aus Registry64 erfolgreich: " & vErg)
                 Else
-                    pErg = ""
+                    vErg = ""
                     gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & "Auslesen " & pWas & " SQL Server aus Registry64 nicht erfolgreich.")
                 End If
             Else
-                gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & "Auslesen " & pWas & " SQL Server aus Registry64 erfolgreich: " & pErg)
+                gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & "Auslesen " & pWas & " SQL Server aus Registry64 erfolgreich: " & vErg)
             End If
         End If
 
         ' Returns "" when neither registry view has the value.
-        Return pErg
+        Return vErg
     End Function
 #End Region
 
@@ -179,13 +179,13 @@ Module AllgemeineFunktionen
         If Microsoft.VisualBasic.Right(vLogdateipfad, 1) <> "\" Then vLogdateipfad = vLogdateipfad & "\"
         PruefeOrdner(vLogdateipfad, "Logfilepfad")
 
-        Dim pServerPort As String
+        Dim vServerPort As String
 
         ' "server,port" is the SqlClient form for a TCP port, e.g. "PC\SQLEXPRESS,1433".
         If pPort <> "" Then
-            pServerPort = pServer & "," & pPort
+            vServerPort = pServer & "," & pPort
         Else
-            pServerPort = pServer
+            vServerPort = pServer
         End If
 
         ' Example: setup run from C:\Setup gives C:\Setup\KPPPT606\, and the empty backup is
@@ -203,9 +203,9 @@ Module AllgemeineFunktionen
         MeldungAnzeigenSQL("Verbindung zum Server herstellen...", 20)
         gLogW.WriteLine("[" & DateTime.Now.ToString & "] Verbindung zum Server herstellen...")
         If SQLAnbindung.chkIntSec.Checked Then
-            vVerbStr = "Integrated Security=SSPI;Data Source=" & pServerPort
+            vVerbStr = "Integrated Security=SSPI;Data Source=" & vServerPort
         Else
-            vVerbStr = (New SqlConnectionStringBuilder With {.Password = pPW, .UserID = pUserID, .DataSource = pServerPort}).ConnectionString
+            vVerbStr = (New SqlConnectionStringBuilder With {.Password = pPW, .UserID = pUserID, .DataSource = vServerPort}).ConnectionString
         End If
         Try
             vverbSQL.ConnectionString = vVerbStr
@@ -280,7 +280,7 @@ Module AllgemeineFunktionen
                     'Use BACKUP LOG WITH NO_TRUNCATE to backup the log if it is available.
                     'RESTORE DATABASE is terminating abnormally.
 
-                    gLogW.WriteLine("[" & DateTime.Now.ToString & "] Datenbank " & gSQLDBNAme & " konnte nicht angelegt werden. Fehler: " & SQLEX.ErrorCode.ToString & " " & SQLEX.Message.ToString)
+                    gLogW.WriteLine("[" & DateTime.Now.ToString & "] Datenbank " & gSQLDBNAme & " konnte nicht angelegt werden. Fehler: " & SQLEX.ErrorCode.ToString & " " & SQLEX.Message)
 
                     ' On Cancel the install stops here, so the database already on the server
                     ' keeps its default database, owner and licence.
@@ -294,8 +294,8 @@ Module AllgemeineFunktionen
                         Catch EXSQL As SqlException
 
                             MsgBox("Die Datenbank " & gSQLDBNAme & " konnte aufgrund Fehlers nicht angelegt werden, bitte kontrollieren Sie das Installationsprotokoll. " _
-                                   & " Fehler: " & EXSQL.Message.ToString)
-                            gLogW.WriteLine("[" & DateTime.Now.ToString & "] Datenbank " & gSQLDBNAme & " konnte nicht ersetzt werden. Fehler: " & EXSQL.ErrorCode.ToString & " " & EXSQL.Message.ToString)
+                                   & " Fehler: " & EXSQL.Message)
+                            gLogW.WriteLine("[" & DateTime.Now.ToString & "] Datenbank " & gSQLDBNAme & " konnte nicht ersetzt werden. Fehler: " & EXSQL.ErrorCode.ToString & " " & EXSQL.Message)
 
                             gFehler = gFehler + 1
                             vverbSQL.Close()
@@ -315,7 +315,7 @@ Module AllgemeineFunktionen
                     'Cannot RESTORE DATABASE because the backup file does not exist.  Restore is terminating abnormally.
 
                     MsgBox("Die Datenbank " & gSQLDBNAme & " konnte nicht angelegt werden, da die Backup-Datei auf einem für den SQL Server nicht vertrauenwürdigen Pfad liegt. " _
-                                 & " Fehler: " & SQLEX.Message.ToString)
+                                 & " Fehler: " & SQLEX.Message)
 
                     gFehler = gFehler + 1
                     vverbSQL.Close()
@@ -328,7 +328,7 @@ Module AllgemeineFunktionen
                 ' Cancel the install stops and the existing database stays as it is.
                 Case 3154
 
-                    gLogW.WriteLine("[" & DateTime.Now.ToString & "] Datenbank " & gSQLDBNAme & " konnte nicht angelegt werden. Fehler: " & SQLEX.ErrorCode.ToString & " " & SQLEX.Message.ToString)
+                    gLogW.WriteLine("[" & DateTime.Now.ToString & "] Datenbank " & gSQLDBNAme & " konnte nicht angelegt werden. Fehler: " & SQLEX.ErrorCode.ToString & " " & SQLEX.Message)
 
                     If MsgBox("Auf dem ausgewählten Server existiert bereits eine Datenbank mit dem Namen " & gSQLDBNAme & ". " &
                     "Der Sicherungssatz, den Sie installieren wollen, stammt nicht von dieser Datenbank." & vbNewLine & vbNewLine &
@@ -341,8 +341,8 @@ Module AllgemeineFunktionen
                         Catch EXSQL As SqlException
 
                             MsgBox("Die Datenbank " & gSQLDBNAme & " konnte aufgrund Fehlers nicht angelegt werden, bitte kontrollieren Sie das Installationsprotokoll. " _
-                                   & " Fehler: " & EXSQL.Message.ToString)
-                            gLogW.WriteLine("[" & DateTime.Now.ToString & "] Datenbank " & gSQLDBNAme & " konnte nicht ersetzt werden. Fehler: " & EXSQL.ErrorCode.ToString & " " & EXSQL.Message.ToString)
+                                   & " Fehler: " & EXSQL.Message)
+                            gLogW.WriteLine("[" & DateTime.Now.ToString & "] Datenbank " & gSQLDBNAme & " konnte nicht ersetzt werden. Fehler: " & EXSQL.ErrorCode.ToString & " " & EXSQL.Message)
 
                             gFehler = gFehler + 1
                             vverbSQL.Close()
@@ -360,7 +360,7 @@ Module AllgemeineFunktionen
 
                 Case Else
                     MsgBox("Die Datenbank " & gSQLDBNAme & " konnte aufgrund Fehlers nicht angelegt werden, bitte kontrollieren Sie das Installationsprotokoll. " _
-                                   & " Fehler: " & SQLEX.Message.ToString)
+                                   & " Fehler: " & SQLEX.Message)
 
                     gFehler = gFehler + 1
                     vverbSQL.Close()
@@ -539,8 +539,6 @@ Module AllgemeineFunktionen
     End Function
     Public Sub FindSQLserversmitDatenbank()
 
-        Dim count As Integer = 0
-
         ' Server_Vorhanden must already have filled LocalServers. Each entry is tried with the
         ' program login.
         For Each zeile In Setup.LocalServers.Items
@@ -549,7 +547,6 @@ Module AllgemeineFunktionen
                 UnInstall.MeineServer.Items.Add(zeile.ToString)
 
             End If
-            count += 1
         Next
 
         UnInstall.Text = "Verfügbare SQL-Server mit KPPPT-Datenbanken"
@@ -673,7 +670,7 @@ Module AllgemeineFunktionen
         SQLAnbindung.InstallDB.Enabled = False
         Dim rowData As DataRow
         Dim vRueckgabe, vServerName, serverVersion As String
-        Dim PCName As String = My.Computer.Name.ToString
+        Dim PCName As String = My.Computer.Name
 
         SQLAnbindung.Text = "Suche SQL-Server, bitte warten..."
         Call Application.DoEvents()
@@ -698,7 +695,7 @@ Module AllgemeineFunktionen
                 gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & "Version gefunden: " & serverVersion)
                 ' Wenn die Version mit 9. beginnt, dann SQL Server 2005-Version
 
-                If serverVersion.ToString.StartsWith("9.") Then
+                If serverVersion.StartsWith("9.") Then
                     gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & "Server nicht zu Auswahlliste hinzugefügt: " & vServerName)
                     gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & "Version nicht zu Auswahlliste hinzugefügt: " & serverVersion)
 
@@ -801,9 +798,6 @@ Module AllgemeineFunktionen
         ' Setup stays disabled during the server scan, so it cannot be used while the list is
         ' built.
         Setup.Enabled = False
-
-        Dim vStandardpfad As String
-        vStandardpfad = New IO.FileInfo(Application.ExecutablePath).DirectoryName & "\"
 
 
         If Server_Vorhanden() <> "" Then

@@ -23,7 +23,7 @@ Public Class SQLAnbindung
         ' Only a single server is preselected. Otherwise the credential fields and Weiter stay
         ' disabled until Felder_oeffnen sees a server name.
         If MeineServer.Items.Count = 1 Then
-            MeineServer.SelectedItem = (MeineServer.Items.Item(0))
+            MeineServer.SelectedItem = MeineServer.Items.Item(0)
         Else
             txtUserID.Enabled = False
             txtPwd.Enabled = False
@@ -59,7 +59,7 @@ Public Class SQLAnbindung
 
         ' Free text counts as a server name. The data and log folders are refilled with the
         ' instance defaults on every call, overwriting any folder chosen earlier.
-        If MeineServer.Text.ToString <> "" Then
+        If MeineServer.Text <> "" Then
             InstallDB.Enabled = True
             txtUserID.Enabled = Not chkIntSec.Checked
             txtPwd.Enabled = Not chkIntSec.Checked
