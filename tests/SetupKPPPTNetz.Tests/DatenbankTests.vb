@@ -1,7 +1,7 @@
 Imports System.IO
 Imports Microsoft.Win32
 
-''' <summary> Jobs A1 to A5: the database setup through its own forms and module. </summary>
+''' <summary> The database setup through its own forms and module. </summary>
 Public Class DatenbankTests
     Implements IDisposable, IClassFixture(Of SqlStandInFixture)
 
@@ -42,7 +42,7 @@ Public Class DatenbankTests
     End Function
 
     <Fact>
-    Public Sub A1_Start_listet_SQL_Server_dieses_Rechners()
+    Public Sub Start_listet_SQL_Server_dieses_Rechners()
         Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SetupKPPPTNetz.exe")
         Dim protokoll As String = StartenBisProtokoll(exe, NeuerOrdner(), "Systemprüfung abgeschlossen")
 
@@ -50,7 +50,7 @@ Public Class DatenbankTests
     End Sub
 
     <Fact>
-    Public Sub A2_legt_Datenbank_mit_Testzeitraum_an()
+    Public Sub legt_Datenbank_mit_Testzeitraum_an()
         Ausfuehren(Sub()
                        Dim f As SQLAnbindung = AnbindungAusfuellen("KPPA2", "kppa2", Passwort)
                        Assert.Contains(Instanz, SetupKPPPT_Netz.My.MyProject.Forms.Setup.OfficePfad.Text)
@@ -71,7 +71,7 @@ Public Class DatenbankTests
     End Sub
 
     <Fact>
-    Public Sub A2_Datenordner_ohne_DefaultData_aus_SQLDataRoot()
+    Public Sub Datenordner_ohne_DefaultData_aus_SQLDataRoot()
         Const schluessel As String = "SOFTWARE\Microsoft\Microsoft SQL Server\MSSQL15.SQLEXPRESS\MSSQLServer"
         Dim vorher As Object = Registry.LocalMachine.OpenSubKey(schluessel).GetValue("DefaultData")
         Registry.LocalMachine.OpenSubKey(schluessel, True).DeleteValue("DefaultData")
@@ -85,7 +85,7 @@ Public Class DatenbankTests
     End Sub
 
     <Fact>
-    Public Sub A2_weist_falsche_Schluessel_ab()
+    Public Sub weist_falsche_Schluessel_ab()
         For Each schluessel In {({"11111", "1111", "111111", "111"}), ({"123", "", "", ""})}
             Ausfuehren(Sub()
                            Dim f As SQLAnbindung = AnbindungAusfuellen("KPPKEY", "kppkey", Passwort)
@@ -105,7 +105,7 @@ Public Class DatenbankTests
     End Sub
 
     <Fact>
-    Public Sub A2_prueft_Eingaben_und_Anmeldung()
+    Public Sub prueft_Eingaben_und_Anmeldung()
         Ausfuehren(Sub()
                        Dim f As SQLAnbindung = AnbindungAusfuellen("KPPIN", "kppin", Passwort)
                        f.DBPasswortWiederholung.Text = "anders"
@@ -127,7 +127,7 @@ Public Class DatenbankTests
     End Sub
 
     <Fact>
-    Public Sub A3_ersetzt_vorhandene_Datenbank_nach_Rueckfrage()
+    Public Sub ersetzt_vorhandene_Datenbank_nach_Rueckfrage()
         Installieren("KPPA3", "kppa3")
         File.AppendAllText(Datei("KPPA3"), "Table" & vbTab & "Marker" & vbTab & "X" & vbLf)
         Antworte(DialogResult.OK)
@@ -139,7 +139,7 @@ Public Class DatenbankTests
     End Sub
 
     <Fact>
-    Public Sub A3_Abbrechen_bei_fremder_Sicherung_behaelt_Datenbank()
+    Public Sub Abbrechen_bei_fremder_Sicherung_behaelt_Datenbank()
         Installieren("KPPA3B", "kppa3b", FremdeSicherung())
         Antworte(DialogResult.Cancel)
         Installieren("KPPA3B", "kppa3b")
@@ -150,7 +150,7 @@ Public Class DatenbankTests
     End Sub
 
     <Fact>
-    Public Sub A4_stellt_gewaehlte_Sicherung_mit_ihrer_Lizenz_her()
+    Public Sub stellt_gewaehlte_Sicherung_mit_ihrer_Lizenz_her()
         Installieren("KPPA4", "kppa4", FremdeSicherung())
 
         Assert.Equal({"Row" & vbTab & "Lizenz" & vbTab & "Datum", "Row" & vbTab & "Kunde 1"}, Zeilen(Datei("KPPA4")))
@@ -159,7 +159,7 @@ Public Class DatenbankTests
     End Sub
 
     <Fact>
-    Public Sub A5_sucht_und_entfernt_Datenbank_und_Benutzer()
+    Public Sub sucht_und_entfernt_Datenbank_und_Benutzer()
         Installieren("KPPA5", "kppa5")
         Ausfuehren(Sub()
                        SetupKPPPT_Netz.My.MyProject.Forms.Setup.Deinstallieren.PerformClick()
@@ -188,7 +188,7 @@ Public Class DatenbankTests
 
 End Class
 
-''' <summary> Job A6: Abbrechen closes the log, offers to show it and closes the window. </summary>
+''' <summary> Abbrechen closes the log, offers to show it and closes the window. </summary>
 Public Class AbbrechenTests
     Implements IDisposable
 
@@ -197,7 +197,7 @@ Public Class AbbrechenTests
     End Sub
 
     <Fact>
-    Public Sub A6_Abbrechen_zeigt_Protokoll_und_schliesst()
+    Public Sub Abbrechen_zeigt_Protokoll_und_schliesst()
         Environment.SetEnvironmentVariable("Tmp", NeuerOrdner())
         Ausfuehren(Sub()
                        SetupKPPPT_Netz.My.MyProject.Forms.Setup.Show()

@@ -1,7 +1,7 @@
 Imports System.IO
 Imports Microsoft.Win32
 
-''' <summary> Jobs B4 and B5: installing and removing the frontend through the client's forms. </summary>
+''' <summary> Installing and removing the frontend through the client's forms. </summary>
 Public Class FrontendTests
     Implements IDisposable, IClassFixture(Of SqlStandInFixture)
 
@@ -20,7 +20,7 @@ Public Class FrontendTests
         Registry.LocalMachine.DeleteSubKeyTree(gRegKeyPath, False)
     End Sub
 
-    ''' <summary> The program login and its database on the stand-in, made by job A2 of the database setup. </summary>
+    ''' <summary> The program login and its database on the stand-in as the database setup makes them. </summary>
     Private Shared Sub DatenbankAnlegen(pDatenbank As String, pBenutzer As String)
         Dim tmp As String = Environment.GetEnvironmentVariable("Tmp")
         Environment.SetEnvironmentVariable("Tmp", NeuerOrdner())
@@ -57,7 +57,7 @@ Public Class FrontendTests
     End Sub
 
     <Fact>
-    Public Sub B4_installiert_Frontend()
+    Public Sub installiert_Frontend()
         DatenbankAnlegen("KPPB4", "kppb4")
         Installieren("KPPB4", "kppb4")
 
@@ -85,7 +85,7 @@ Public Class FrontendTests
     End Sub
 
     <Fact>
-    Public Sub B4_installiert_nichts_ohne_gueltige_Verbindung()
+    Public Sub installiert_nichts_ohne_gueltige_Verbindung()
         DatenbankAnlegen("KPPB4F", "kppb4f")
         Ausfuehren(Sub()
                        Dim f As FrontendInstallieren = Frontend("KPPB4F", "kppb4f")
@@ -105,7 +105,7 @@ Public Class FrontendTests
     End Sub
 
     <Fact>
-    Public Sub B5_entfernt_Frontend()
+    Public Sub entfernt_Frontend()
         DatenbankAnlegen("KPPB5", "kppb5")
         Installieren("KPPB5", "kppb5")
         Dim links As String()

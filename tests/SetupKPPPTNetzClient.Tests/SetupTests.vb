@@ -1,7 +1,7 @@
 Imports System.IO
 Imports Microsoft.Win32
 
-''' <summary> Jobs B1 to B3 and B6: the client's Setup window. </summary>
+''' <summary> The client's Setup window. </summary>
 Public Class SetupTests
     Implements IDisposable
 
@@ -34,7 +34,7 @@ Public Class SetupTests
     End Function
 
     <Fact>
-    Public Sub B1_Start_oeffnet_Protokoll_und_prueft_System()
+    Public Sub Start_oeffnet_Protokoll_und_prueft_System()
         Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SetupKPPPTNetzClient.exe")
         Dim protokoll As String = StartenBisProtokoll(exe, NeuerOrdner(), "Systemprüfung abgeschlossen")
 
@@ -43,7 +43,7 @@ Public Class SetupTests
     End Sub
 
     <Fact>
-    Public Sub B1_Systempruefung_gibt_nur_Fehlendes_an()
+    Public Sub Systempruefung_gibt_nur_Fehlendes_an()
         Treiber(False, False)
         Ausfuehren(Sub()
                        Formular().Show()
@@ -76,7 +76,7 @@ Public Class SetupTests
     End Sub
 
     <Fact>
-    Public Sub B2_installiert_OLEDB_Treiber()
+    Public Sub installiert_OLEDB_Treiber()
         Treiber(False, False)
         Ausfuehren(Sub()
                        Formular().Show()
@@ -91,7 +91,7 @@ Public Class SetupTests
     End Sub
 
     <Fact>
-    Public Sub B3_installiert_ODBC_Treiber_und_prueft_System_erneut()
+    Public Sub installiert_ODBC_Treiber_und_prueft_System_erneut()
         Treiber(True, False)
         Ausfuehren(Sub()
                        Formular().Show()
@@ -107,7 +107,7 @@ Public Class SetupTests
     End Sub
 
     <Fact>
-    Public Sub B6_Abbrechen_zeigt_Protokoll_und_schliesst()
+    Public Sub Abbrechen_zeigt_Protokoll_und_schliesst()
         Ausfuehren(Sub()
                        Formular().Show()
                        Antworte(DialogResult.Yes)
